@@ -170,18 +170,18 @@ Public Class frmComplaint
         Dim cnt As Boolean
 
         ServicePointManager.ServerCertificateValidationCallback = AddressOf ValidateRemoteCertificate
+        Call CheckServerDetail()
 
-        mUrlRegister = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//registercomplaint"
-        mUrlLastComplaint = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//getlastcomplaint//"
-        mUrlStaffName = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//getstaffname//"
-        mUrlCloseComplaint = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//closecomplaint"
-        mUrlComplaintHistory = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//getcomplainthistory?regcode="
-        mUrlCheckRegCode = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//checkregcode?regcode="
-        mUrlMarkCheckIn = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//markcheckin"
+        mUrlRegister = gIP & "//EsComplaintService//EsComplaintService.svc//registercomplaint"
+        mUrlLastComplaint = gIP & "//EsComplaintService//EsComplaintService.svc//getlastcomplaint//"
+        mUrlStaffName = gIP & "//EsComplaintService//EsComplaintService.svc//getstaffname//"
+        mUrlCloseComplaint = gIP & "//EsComplaintService//EsComplaintService.svc//closecomplaint"
+        mUrlComplaintHistory = gIP & "//EsComplaintService//EsComplaintService.svc//getcomplainthistory?regcode="
+        mUrlCheckRegCode = gIP & "//EsComplaintService//EsComplaintService.svc//checkregcode?regcode="
+        mUrlMarkCheckIn = gIP & "//EsComplaintService//EsComplaintService.svc//markcheckin"
 
         Call ClearLables()
 
-        Call CheckServerDetail()
         Call PickProjectType()
 
         If gServerUserID = "NA" Then

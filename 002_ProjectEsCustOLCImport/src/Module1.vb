@@ -55,6 +55,7 @@ err_:
         Dim sPtr As StreamReader
         Dim Location As String
         Dim IsFtpON As String
+        gIP = "https://203.0.113.10"
         Try
             sPtr = My.Computer.FileSystem.OpenTextFileReader(Application.StartupPath & "\SyncDetail.txt")
             If sPtr.EndOfStream Then
@@ -62,6 +63,7 @@ err_:
             Else
                 gInterval = sPtr.ReadLine
             End If
+            If Not sPtr.EndOfStream Then gIP = sPtr.ReadLine
             sPtr.Close()
         Catch ex As FileNotFoundException
             gInterval = 1

@@ -129,7 +129,7 @@ Public Class frmSync
             Call CreateTextFile("Errlog_Internet.txt", "No Internet Connectivity !!! Try later !")
         Else
 
-            murl = "https://203.0.113.10//EsComplaintService//EsComplaintService.svc//"
+            murl = gIP & "//EsComplaintService//EsComplaintService.svc//"
             mUrlGetComplaint = murl & "getcomplaints"
             mUrlUpdateComplaint = murl & "updatecomplaintstatus"
             mUrlGetCloseComplaints = murl & "getclosecomplaints"

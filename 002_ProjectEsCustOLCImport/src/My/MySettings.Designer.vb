@@ -44,4 +44,12 @@ Namespace My
             End Get
         End Property
     End Class
+
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.ProjectEsCustOLCImport.My.MySettings
+            Get
+                Return Global.ProjectEsCustOLCImport.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
