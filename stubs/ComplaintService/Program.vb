@@ -142,7 +142,7 @@ Public Module Program
                 Next
                 Reply(lContext, 200, Result("deletecustomers", "200"))
             Case "getofflinecomplaints"
-                OfflineComplaints.AddRange(lBody)
+                OfflineComplaints.AddRange(lBody.Children(Of JObject)())
                 Reply(lContext, 200, Result("getofflinecomplaints", "200"))
             Case "getcheckin"
                 Reply(lContext, 200, Result("getcheckin", New JArray(CheckIns.Where(Function(c) c("imported") Is Nothing))))

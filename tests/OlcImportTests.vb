@@ -1,0 +1,195 @@
+Imports ProjectEsCustOLCImport
+Imports Service = ComplaintService.Program
+
+' Part 2 as the program joins it: frmSync, its Import button, its timer and its worker, against the stand-ins.
+Public Class OlcImportTests
+    Implements IDisposable
+
+    Private ReadOnly mOffice As String
+    Private mForm As frmSync
+
+    Public Sub New()
+        StandIns.Start()
+        mOffice = NewCatalog("002_ProjectEsCustOLCImport")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mForm IsNot Nothing Then mForm.Dispose()
+        RemoveSettings()
+    End Sub
+
+    Private Sub StartProgram(Optional ByVal lService As String = ServiceAddress)
+        Dim lLogin = Module1.EncryptPassword("sa", "E")
+        WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", SqlServerName, mOffice)
+        WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", lLogin, lLogin)
+        WriteSetting(Windows.Forms.Application.StartupPath, "SyncDetail.txt", "1", lService)
+        mForm = New frmSync
+        mForm.Show()
+    End Sub
+
+    Private Sub Import()
+        mForm.Show()
+        mForm.btnSync.PerformClick()
+        WaitFor(Function() Not mForm.BackgroundWorker1.IsBusy)
+    End Sub
+
+    Private Sub AddCustomer(ByVal lCode As Integer, ByVal lName As String, Optional ByVal lSlcd As String = "CL")
+        Execute(mOffice, "insert into acm (Code, Name, Slcd) values (@p0, @p1, @p2)", lCode, lName, lSlcd)
+    End Sub
+
+    ' a complaint as part 1 registers it, with the number the service gave it
+    Private Function Complaint(ByVal lNo As Integer, ByVal lAcno As Integer, ByVal lName As String, Optional ByVal lEmail As String = "desk@demo.in") As JObject
+        Dim lComplaint As New JObject From {
+            {"complaint_no", lNo}, {"complaint_code", "2"}, {"acno", lAcno.ToString}, {"gstin", "27AAAPL1234C1Z5"}, {"name", lName},
+            {"remarks", "Printer jams"}, {"c_date", "15-Dec-2026"}, {"c_time", "10:30 AM"}, {"mobile_1", "9800000001"},
+            {"mobile_2", "9800000002"}, {"email_id", lEmail}, {"telephone", "022-555"}, {"branch", ""}, {"project_type", ""},
+            {"offline", "N"}, {"closed_by", ""}, {"staff_remark", ""}, {"username", "Asha"}, {"es_version", "150"},
+            {"custmaxuser", "5"}, {"dataseptill", "2026"}, {"status", "P"}}
+        Service.Complaints.Add(lComplaint)
+        Return lComplaint
+    End Function
+
+    <Fact>
+    Public Sub StartConnectsAndGoesToTheTray()
+        StartProgram()
+        Assert.Equal("Connected", mForm.Label2.Text)
+        Assert.True(mForm.NotifyIconAPI.Visible)
+        Assert.Equal(ConnectionState.Open, Module1.db.State)
+    End Sub
+
+    <Fact>
+    Public Sub CreateCustomersUploadsTheUnmarkedClientsAndMarksThem()
+        AddCustomer(1, "Alpha Stores")
+        AddCustomer(2, "Beta Mart")
+        Execute(mOffice, "update acm set ChqClearType = '#' where Code = 2")
+        AddCustomer(3, "Gamma Supplier", "SP")
+        StartProgram()
+        Import()
+        Assert.Equal({1}, Service.Customers.Keys.ToArray())
+        Assert.Equal("Alpha Stores", Service.Customers(1))
+        Assert.Equal({"#", "#", ""}, Rows(mOffice, "select ChqClearType from acm order by Code").Select(Function(r) r(0)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DeleteCustomersRemovesThemFromTheServiceAndTheTable()
+        Service.Customers(5) = "Old Shop"
+        Service.Customers(6) = "Kept Shop"
+        Execute(mOffice, "insert into AcmDeleted (Code, Name) values (5, @p0)", "Old Shop")
+        StartProgram()
+        Import()
+        Assert.Equal({6}, Service.Customers.Keys.ToArray())
+        Assert.Empty(Rows(mOffice, "select * from AcmDeleted"))
+    End Sub
+
+    <Fact>
+    Public Sub ImportComplaintAddsTheCallAndUpdatesTheCustomer()
+        AddCustomer(7, "Delta Traders")
+        Execute(mOffice, "update acm set ChqClearType = '#'")
+        Dim lComplaint = Complaint(41, 7, "Delta Traders")
+        StartProgram()
+        Import()
+        Assert.Equal({"41", "2", "Printer Problem", "7", "Printer jams", "10:30", "AM", "9800000001", "0", "Asha"},
+                     Rows(mOffice, "select Srlno, ProblemType, ProblemDescription, Acno, Remarks, CallTime, CallAmPm, Mobile1, CallStatus, UserName from Callreport").Single())
+        Assert.Equal({"27AAAPL1234C1Z5", "022-555", "desk@demo.in", "150", "5", "2026"},
+                     Rows(mOffice, "select Fathername, Telephone, EMail, EsVersion, CustMaxUser, DataSepTill from acm").Single())
+        Assert.Equal({"Regd.Mobile-1|9800000001|-2", "Regd.Mobile-2|9800000002|-1"},
+                     Rows(mOffice, "select Name || '|' || Mobile || '|' || Srlno from acmcontact where Acno = 7 order by Name").Select(Function(r) r(0)).ToArray())
+        Assert.Equal("P", CStr(lComplaint("imported")))
+    End Sub
+
+    <Fact>
+    Public Sub ImportCloseComplaintsAddsTheClosedCall()
+        AddCustomer(8, "Epsilon Foods")
+        Execute(mOffice, "update acm set ChqClearType = '#'")
+        Dim lComplaint = Complaint(42, 8, "Epsilon Foods")
+        lComplaint("status") = "X"
+        lComplaint("closed_by") = "Ravi Kumar"
+        lComplaint("staff_remark") = "Driver reinstalled"
+        lComplaint("imported") = "P"
+        StartProgram()
+        Import()
+        Assert.Equal({"42", "1", "2", "Ravi Kumar", "Driver reinstalled", "10:30", "AM"},
+                     Rows(mOffice, "select Srlno, CallStatus, CallType, ExecutiveName, ExecutiveRemark, CloseTime, CloseAmPm from Callreport").Single())
+        Assert.Equal("E", CStr(lComplaint("closeimported")))
+    End Sub
+
+    <Fact>
+    Public Sub CreateOfflineComplaintsSendsTheClosedOfflineCallsAndMarksThem()
+        AddCustomer(9, "Zeta Pharma")
+        Execute(mOffice, "update acm set ChqClearType = '#'")
+        Execute(mOffice, "insert into Callreport (Srlno, Acno, ProblemDescription, CallDate, CallTime, CallAmPm, CloseDate, CloseTime, CloseAmPm, ExecutiveName, ExecutiveRemark, CallStatus) " &
+                "values (-3, 9, 'Billing Stopped', '14-Dec-2026', '9:05', 'AM', '14-Dec-2026', '11:45', 'AM', 'Ravi Kumar', @p0, 1)", "Restarted [server]")
+        Execute(mOffice, "insert into Callreport (Srlno, Acno, CallStatus) values (-4, 9, 0)")
+        StartProgram()
+        Import()
+        Dim lSent = Service.OfflineComplaints.Single()
+        Assert.Equal({"9", "-3", "Billing Stopped", "9:05 AM", "11:45 AM", "Zeta Pharma", "Ravi Kumar", "Restarted `server`"},
+                     {"acno", "complaint_no", "remarks", "c_time", "r_time", "name", "closed_by", "staff_remark"}.Select(Function(k) CStr(lSent(k))).ToArray())
+        Assert.Equal({"-4|", "-3|#"}, Rows(mOffice, "select Srlno || '|' || ifnull(SyncTag, '') from Callreport order by Srlno").Select(Function(r) r(0)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ImportCheckInAddsTheStaffAttendance()
+        AddCustomer(9, "Zeta Pharma")
+        Execute(mOffice, "insert into acm (Code, Name, Slcd, GlType, Gstno, ChqClearType) values (50, 'Ravi Kumar', 'SF', 'S', 'STAFF1', '#')")
+        Execute(mOffice, "update acm set ChqClearType = '#'")
+        Dim lCheckIn As New JObject From {{"StaffCode", "STAFF1"}, {"Acno", 9}, {"s_date", "15-Dec-2026"}, {"s_time", "10:30 AM"}}
+        Service.CheckIns.Add(lCheckIn)
+        StartProgram()
+        Import()
+        Assert.Equal({"STAFF1", "9", "10:30 AM"}, Rows(mOffice, "select StaffCode, Acno, sTime from StaffCheckIn").Single())
+        Assert.Equal({"50", "10:30 AM", "P", "9"}, Rows(mOffice, "select Acno, Timing, Mark, CustCode from StaffAttendence").Single())
+        Assert.Equal("X", CStr(lCheckIn("imported")))
+    End Sub
+
+    <Fact>
+    Public Sub TheTimerImportsAndTheNextImportOpensTheConnectionAgain()
+        AddCustomer(1, "Alpha Stores")
+        StartProgram()
+        WaitFor(Function() Service.Customers.ContainsKey(1) AndAlso Not mForm.BackgroundWorker1.IsBusy)
+        Assert.Equal(ConnectionState.Closed, Module1.db.State)
+        AddCustomer(2, "Beta Mart")
+        Import()
+        Assert.Equal({1, 2}, Service.Customers.Keys.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub CustomersGoInChunksOfAHundredWithTheirNamesCleaned()
+        For lCode = 1 To 150
+            AddCustomer(lCode, "Shop " & lCode)
+        Next
+        Execute(mOffice, "update acm set Name = @p0 where Code = 150", "Sam's ""Shop"" [1]; 100%")
+        StartProgram()
+        Import()
+        Assert.Equal(150, Service.Customers.Count)
+        Assert.Equal("Sam`s `Shop` `1`` 100`", Service.Customers(150))
+        Assert.Empty(Rows(mOffice, "select Code from acm where ChqClearType is null"))
+    End Sub
+
+    <Fact>
+    Public Sub ImportComplaintMarksAnUnknownCustomerNAAndLeavesAnInvalidEmailOut()
+        AddCustomer(7, "Delta Traders")
+        Execute(mOffice, "update acm set ChqClearType = '#', EMail = 'old@demo.in'")
+        Dim lKnown = Complaint(43, 7, "Delta Traders", "not an email")
+        Dim lUnknown = Complaint(44, 7, "Someone Else")
+        StartProgram()
+        Import()
+        Assert.Equal("P", CStr(lKnown("imported")))
+        Assert.Equal("NA", CStr(lUnknown("imported")))
+        Assert.Equal({"old@demo.in", "022-555"}, Rows(mOffice, "select EMail, Telephone from acm").Single())
+        Assert.Equal(2, Rows(mOffice, "select * from Callreport").Count)
+    End Sub
+
+    <Fact>
+    Public Sub AServiceErrorIsWrittenToItsErrlogAndNothingIsMarked()
+        AddCustomer(1, "Alpha Stores")
+        StartProgram(ServiceAddress & "/EsComplaintService.svc/retired")
+        Import()
+        Dim lErrlog = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Errlog_Cust_3_404.txt")
+        Assert.Contains("Endpoint not found", File.ReadAllText(lErrlog))
+        File.Delete(lErrlog)
+        Assert.Empty(Service.Customers)
+        Assert.Equal("", Rows(mOffice, "select ifnull(ChqClearType, '') from acm").Single()(0))
+    End Sub
+
+End Class
