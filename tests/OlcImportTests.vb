@@ -19,18 +19,11 @@ Public Class OlcImportTests
     End Sub
 
     Private Sub StartProgram(Optional ByVal lService As String = ServiceAddress)
-        Dim lLogin = Module1.EncryptPassword("sa", "E")
-        WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", SqlServerName, mOffice)
-        WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", lLogin, lLogin)
-        WriteSetting(Windows.Forms.Application.StartupPath, "SyncDetail.txt", "1", lService)
-        mForm = New frmSync
-        mForm.Show()
+        mForm = StartOlcImport(mOffice, lService)
     End Sub
 
     Private Sub Import()
-        mForm.Show()
-        mForm.btnSync.PerformClick()
-        WaitFor(Function() Not mForm.BackgroundWorker1.IsBusy)
+        StandIns.Import(mForm)
     End Sub
 
     Private Sub AddCustomer(ByVal lCode As Integer, ByVal lName As String, Optional ByVal lSlcd As String = "CL")

@@ -75,6 +75,24 @@ Public Module StandIns
         mSettings.Clear()
     End Sub
 
+    ' part 2 with its settings files, as stubs/start writes them
+    Public Function StartOlcImport(ByVal lOffice As String, Optional ByVal lService As String = ServiceAddress) As ProjectEsCustOLCImport.frmSync
+        Dim lLogin = ProjectEsCustOLCImport.Module1.EncryptPassword("sa", "E")
+        WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", SqlServerName, lOffice)
+        WriteSetting(Application.StartupPath, "ServerDetail.txt", lLogin, lLogin)
+        WriteSetting(Application.StartupPath, "SyncDetail.txt", "1", lService)
+        Dim lForm As New ProjectEsCustOLCImport.frmSync
+        lForm.Show()
+        Return lForm
+    End Function
+
+    ' part 2's Import button, until its worker is done
+    Public Sub Import(ByVal lForm As ProjectEsCustOLCImport.frmSync)
+        lForm.Show()
+        lForm.btnSync.PerformClick()
+        WaitFor(Function() Not lForm.BackgroundWorker1.IsBusy)
+    End Sub
+
     ' pumps the form's messages until lDone holds
     Public Sub WaitFor(ByVal lDone As Func(Of Boolean), Optional ByVal lSeconds As Integer = 30)
         Dim lUntil = Now.AddSeconds(lSeconds)
@@ -112,7 +130,8 @@ Public Class Dialogs
                 lInput.Text = lAnswer
                 lAnswer = "OK"
             End If
-            lForm.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = lAnswer).PerformClick()
+            Dim lButtons = lForm.Controls.OfType(Of Button)()
+            Call If(lButtons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = lAnswer), lButtons.First()).PerformClick()
         Next
     End Sub
 End Class

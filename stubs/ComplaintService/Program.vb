@@ -118,7 +118,9 @@ Public Module Program
                 lComplaint("staff_remark") = lRow("staff_remark")
                 Reply(lContext, 200, New JObject From {{"Serials", lComplaint("complaint_no")}, {"Statuscode", "200"}})
             Case "getcomplainthistory"
-                Dim lHistory As New JArray(Complaints.Concat(OfflineComplaints).Where(Function(c) CInt(c("acno")) = lRegCode))
+                Dim lHistory As New JArray(Complaints.Concat(OfflineComplaints).Where(Function(c) CInt(c("acno")) = lRegCode).Select(
+                    Function(c) New JObject({"complaint_no", "c_date", "c_time", "project_type", "remarks", "closed_by", "r_date", "r_time"}.
+                                            Select(Function(k) New JProperty(k, If(c(k), ""))))))
                 Reply(lContext, 200, Result("getcomplainthistory", lHistory))
             Case "markcheckin"
                 CheckIns.Add(New JObject From {{"StaffCode", lBody("lStaffCode")}, {"Acno", CInt(lBody("lAcno"))}, {"s_date", Today()}, {"s_time", TimeNow()}})
