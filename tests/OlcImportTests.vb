@@ -51,6 +51,19 @@ Public Class OlcImportTests
     End Sub
 
     <Fact>
+    Public Sub MinimizeGoesToTheTrayAndItsMenuCloses()
+        StartProgram()
+        Dim lClosed As Boolean
+        mForm.Show()
+        mForm.btnMinimize.PerformClick()
+        WaitFor(Function() Not mForm.Visible, 5)
+        Assert.Equal("OLC Import minimized!!!", mForm.NotifyIconAPI.BalloonTipText)
+        AddHandler mForm.FormClosed, Sub() lClosed = True
+        mForm.NotifyIconAPI.ContextMenu.MenuItems(0).PerformClick()
+        WaitFor(Function() lClosed, 5)
+    End Sub
+
+    <Fact>
     Public Sub CreateCustomersUploadsTheUnmarkedClientsAndMarksThem()
         AddCustomer(1, "Alpha Stores")
         AddCustomer(2, "Beta Mart")

@@ -63,6 +63,18 @@ Public Class OnlineComplaintTests
     End Sub
 
     <Fact>
+    Public Sub AnAccessDatabaseCantBeOpenedHereAndTheConnectionErrorIsLogged()
+        WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", "Customer.mdb")
+        WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", Module1.EncryptPassword("sa", "E"), "", "A", ServiceAddress)
+        Dialogs.Answer()
+        mForm = New frmComplaint
+        mForm.Show()
+        Assert.Contains("'Microsoft.Jet.OLEDB.4.0' provider is not registered", Dialogs.Said.First())
+        Assert.True(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ErrLog", "Errlog_Connection.txt")))
+        Assert.True(mForm.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub FirstRegistrationSavesTheRegistrationCode()
         Execute(mCustomer, "update control set RegCode = 0")
         StartProgram("", "sa", "Yes", "admin", "101")
@@ -189,6 +201,7 @@ Public Class OnlineComplaintTests
         mForm.ValidateChildren()
         Assert.Equal({"Printer Not Working", "Ramesh Kumar"}, {mForm.txtRemarks.Text, mForm.txtCPerson.Text})
         mForm.Activate()
+        WaitFor(Function() Windows.Forms.Form.ActiveForm Is mForm, 5)
         mForm.txtMobile1.Focus()
         PressKey("txtDesc_KeyDown", mForm.txtMobile1, Windows.Forms.Keys.Enter)
         WaitFor(Function() mForm.txtMobile2.Focused, 5)

@@ -86,10 +86,9 @@ Public Module StandIns
         Return lForm
     End Function
 
-    ' part 2's Import button, until its worker is done
+    ' part 2's Import button, until its worker is done; clicked even while the form sits in the tray
     Public Sub Import(ByVal lForm As ProjectEsCustOLCImport.frmSync)
-        lForm.Show()
-        lForm.btnSync.PerformClick()
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lForm.btnSync, {EventArgs.Empty})
         WaitFor(Function() Not lForm.BackgroundWorker1.IsBusy)
     End Sub
 
