@@ -51,6 +51,21 @@ Public Class OlcImportTests
     End Sub
 
     <Fact>
+    Public Sub StartWithNoNetworkWritesItsErrlogAndDoesNotConnect()
+        Dim lErrlog = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Errlog_Internet.txt")
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Try
+            StartProgram()
+        Finally
+            Net.WebRequest.DefaultWebProxy = New Net.WebProxy(ServiceAddress)
+        End Try
+        Assert.Equal("No Internet Connectivity !!! Try later !", File.ReadAllText(lErrlog))
+        File.Delete(lErrlog)
+        Assert.NotEqual("Connected", mForm.Label2.Text)
+        Assert.False(mForm.TimerAPI.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub MinimizeGoesToTheTrayAndItsMenuCloses()
         StartProgram()
         Dim lClosed As Boolean
