@@ -7,7 +7,6 @@ Imports System.Data.SqlClient
 Namespace Global.System.Data.OleDb
 
     Public Class OleDbConnection
-        Implements IDisposable
 
         Public Property ConnectionString As String
         Friend Connection As SqlConnection
@@ -32,10 +31,6 @@ Namespace Global.System.Data.OleDb
 
         Public Sub Close()
             If Connection IsNot Nothing Then Connection.Close()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
         End Sub
     End Class
 
