@@ -1,6 +1,8 @@
 ' Stand-in for System.Data.OleDb, compiled into part 1 when it is not built on Windows (Mono's
 ' OleDbConnection.Open throws "OleDb is not implemented"). Only the members part 1 calls.
-' Provider=SQLOLEDB hands on to System.Data.SqlClient; no other provider can be had here.
+' Provider=SQLOLEDB hands on to System.Data.SqlClient. Provider=Microsoft.Jet.OLEDB.4.0 stands in for the
+' Access engine: it opens its Data Source file as a SQLite database through Mono.Data.Sqlite, accepts any
+' database password, and fails on a missing file. No other provider can be had here.
 Imports System.Data.Common
 Imports System.Data.SqlClient
 
@@ -8,8 +10,9 @@ Namespace Global.System.Data.OleDb
 
     Public Class OleDbConnection
 
+        Private Const SqliteType As String = "Mono.Data.Sqlite.SqliteConnection, Mono.Data.Sqlite, Version=4.0.0.0, Culture=neutral, PublicKeyToken=0738eb9f132ed756"
         Public Property ConnectionString As String
-        Friend Connection As SqlConnection
+        Friend Connection As DbConnection
 
         Public ReadOnly Property State As ConnectionState
             Get
@@ -21,11 +24,15 @@ Namespace Global.System.Data.OleDb
         Public Sub Open()
             Dim lBuilder As New DbConnectionStringBuilder With {.ConnectionString = ConnectionString}
             Dim lProvider As String = CStr(lBuilder("Provider"))
-            If Not lProvider.Equals("SQLOLEDB", StringComparison.OrdinalIgnoreCase) Then
+            lBuilder.Remove("Provider")
+            If lProvider.Equals("SQLOLEDB", StringComparison.OrdinalIgnoreCase) Then
+                Connection = New SqlConnection(lBuilder.ConnectionString)
+            ElseIf lProvider.Equals("Microsoft.Jet.OLEDB.4.0", StringComparison.OrdinalIgnoreCase) Then
+                Connection = Activator.CreateInstance(Type.GetType(SqliteType, True))
+                Connection.ConnectionString = New DbConnectionStringBuilder From {{"Data Source", lBuilder("Data Source")}, {"FailIfMissing", True}}.ConnectionString
+            Else
                 Throw New InvalidOperationException("The '" & lProvider & "' provider is not registered on the local machine.")
             End If
-            lBuilder.Remove("Provider")
-            Connection = New SqlConnection(lBuilder.ConnectionString)
             Connection.Open()
         End Sub
 
@@ -35,10 +42,11 @@ Namespace Global.System.Data.OleDb
     End Class
 
     Public Class OleDbCommand
-        Private ReadOnly mCommand As SqlCommand
+        Private ReadOnly mCommand As DbCommand
 
         Public Sub New(ByVal lSql As String, ByVal lConnection As OleDbConnection)
-            mCommand = New SqlCommand(lSql, lConnection.Connection)
+            mCommand = lConnection.Connection.CreateCommand()
+            mCommand.CommandText = lSql
         End Sub
 
         Public Function ExecuteReader() As OleDbDataReader
@@ -51,9 +59,9 @@ Namespace Global.System.Data.OleDb
     End Class
 
     Public Class OleDbDataReader
-        Private ReadOnly mReader As SqlDataReader
+        Private ReadOnly mReader As DbDataReader
 
-        Friend Sub New(ByVal lReader As SqlDataReader)
+        Friend Sub New(ByVal lReader As DbDataReader)
             mReader = lReader
         End Sub
 
