@@ -31,6 +31,15 @@ Public Class OnlineComplaintTests
         mForm.Show()
     End Sub
 
+    ' part 1 with the kind A: ServerName.txt names the Access database file
+    Private Sub StartAccess(ByVal lFile As String, ParamArray lAnswers() As String)
+        WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", lFile)
+        WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", Module1.EncryptPassword("sa", "E"), Module1.EncryptPassword("sa", "E"), "A", ServiceAddress)
+        Dialogs.Answer(lAnswers)
+        mForm = New frmComplaint
+        mForm.Show()
+    End Sub
+
     Private Sub Click(ByVal lButton As Windows.Forms.Button, ParamArray lAnswers() As String)
         Dialogs.Answer(lAnswers)
         lButton.PerformClick()
@@ -63,14 +72,19 @@ Public Class OnlineComplaintTests
     End Sub
 
     <Fact>
-    Public Sub AnAccessDatabaseCantBeOpenedHereAndTheConnectionErrorIsLogged()
-        WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", "Customer.mdb")
-        WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", Module1.EncryptPassword("sa", "E"), "", "A", ServiceAddress)
-        Dialogs.Answer()
-        mForm = New frmComplaint
-        mForm.Show()
-        Assert.Contains("'Microsoft.Jet.OLEDB.4.0' provider is not registered", Dialogs.Said.First())
+    Public Sub StartWithAnAccessDatabaseFillsTheFormAndSavesTheRegistrationCode()
+        Execute(mCustomer, "update control set RegCode = 0")
+        StartAccess(Path.Combine(DataFolder, mCustomer & ".db"), "Yes", "admin", "101")
+        Assert.Equal({"desk@demo.in", "9800000001", "Registration Code : 101"}, {mForm.txtEmail.Text, mForm.txtMobile1.Text, mForm.lblRegCode.Text})
+        Assert.Equal("101", Control("RegCode"))
+    End Sub
+
+    <Fact>
+    Public Sub AMissingAccessDatabaseGivesTheConnectionMessageAndIsLogged()
+        StartAccess(Path.Combine(DataFolder, "Missing.mdb"))
+        Assert.StartsWith("5" & vbCrLf, Dialogs.Said.First())
         Assert.True(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ErrLog", "Errlog_Connection.txt")))
+        Assert.False(File.Exists(Path.Combine(DataFolder, "Missing.mdb")))
         Assert.True(mForm.IsDisposed)
     End Sub
 

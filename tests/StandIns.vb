@@ -7,12 +7,13 @@ Imports System.Windows.Forms
 Public Module StandIns
     Public Const SqlServerName As String = "127.0.0.1,14339"
     Public Const ServiceAddress As String = "http://127.0.0.1:8089"
+    Public ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath(), "complaint-tests-" & Guid.NewGuid().ToString("N"))
     Private mStarted As Boolean
     Private mCatalogs As Integer
 
     Public Sub Start()
         If Not mStarted Then
-            SqlServer.Program.Start(14339, Path.Combine(Path.GetTempPath(), "complaint-tests-" & Guid.NewGuid().ToString("N")))
+            SqlServer.Program.Start(14339, DataFolder)
             ComplaintService.Program.Start(8089)
             ' what http_proxy does for the programs' connectivity check when they run alone
             Net.WebRequest.DefaultWebProxy = New Net.WebProxy(ServiceAddress)
