@@ -21,20 +21,23 @@ Public Class OnlineComplaintTests
         RemoveSettings()
     End Sub
 
-    ' part 1 in a mode, with its settings files, as stubs/start writes them; lAnswers answer the dialogs on the way
+    ' part 1 in a mode, with its settings files, as stubs/start writes them
     Private Sub StartProgram(ByVal lMode As String, ByVal lUser As String, ParamArray lAnswers() As String)
         WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", SqlServerName, mCustomer)
         WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", Module1.EncryptPassword(lUser, "E"), Module1.EncryptPassword("sa", "E"), "", ServiceAddress)
         WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "OnlineComp_Cred.txt", "101", "Demo Traders", "", "9800000005", "", "", lMode)
-        Dialogs.Answer(lAnswers)
-        mForm = New frmComplaint
-        mForm.Show()
+        ShowForm(lAnswers)
     End Sub
 
     ' part 1 with the kind A: ServerName.txt names the Access database file
     Private Sub StartAccess(ByVal lFile As String, ParamArray lAnswers() As String)
         WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", lFile)
         WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", Module1.EncryptPassword("sa", "E"), Module1.EncryptPassword("sa", "E"), "A", ServiceAddress)
+        ShowForm(lAnswers)
+    End Sub
+
+    ' the form, as the program starts it; lAnswers answer the dialogs on the way
+    Private Sub ShowForm(ByVal lAnswers() As String)
         Dialogs.Answer(lAnswers)
         mForm = New frmComplaint
         mForm.Show()
