@@ -66,16 +66,35 @@ Public Class OlcImportTests
     End Sub
 
     <Fact>
-    Public Sub MinimizeGoesToTheTrayAndItsMenuCloses()
-        StartProgram()
-        Dim lClosed As Boolean
-        mForm.Show()
-        mForm.btnMinimize.PerformClick()
-        WaitFor(Function() Not mForm.Visible, 5)
-        Assert.Equal("OLC Import minimized!!!", mForm.NotifyIconAPI.BalloonTipText)
-        AddHandler mForm.FormClosed, Sub() lClosed = True
-        mForm.NotifyIconAPI.ContextMenu.MenuItems(0).PerformClick()
-        WaitFor(Function() lClosed, 5)
+    Public Sub TheTrayRestoresTheWindowMinimizeGoesBackAndItsMenuClosesThisInstanceAlone()
+        ' another instance, as the process list names it
+        Dim lOther = Path.Combine(DataFolder, "EsCustOLCImport")
+        File.Copy("/bin/sleep", lOther)
+        Dim lRunning = Diagnostics.Process.Start(lOther, "20")
+        Try
+            StartProgram()
+            WaitFor(Function() Not mForm.Visible, 5)
+            Dim lActivated, lClosed As Boolean
+            AddHandler mForm.Activated, Sub() lActivated = True
+            For Each lEvent In {"OnDoubleClick", "OnMouseDoubleClick"}
+                GetType(Windows.Forms.NotifyIcon).GetMethod(lEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(mForm.NotifyIconAPI, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 2, 0, 0, 0)})
+            Next
+            WaitFor(Function() lActivated, 5)
+            Assert.Equal(Windows.Forms.FormWindowState.Normal, mForm.WindowState)
+            Assert.False(mForm.NotifyIconAPI.Visible)
+            ' under Mono, Show on the minimized form raises Resize, whose handler hides it again: shown once more here
+            mForm.Show()
+            mForm.btnMinimize.PerformClick()
+            WaitFor(Function() Not mForm.Visible, 5)
+            Assert.True(mForm.NotifyIconAPI.Visible)
+            AddHandler mForm.FormClosed, Sub() lClosed = True
+            mForm.NotifyIconAPI.ContextMenu.MenuItems(0).PerformClick()
+            WaitFor(Function() lClosed, 5)
+            Assert.False(lRunning.HasExited)
+        Finally
+            If Not lRunning.HasExited Then lRunning.Kill()
+        End Try
     End Sub
 
     <Fact>

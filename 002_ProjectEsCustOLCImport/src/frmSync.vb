@@ -70,6 +70,7 @@ Public Class frmSync
     End Function
 
     Private Sub frmSync_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        RemoveHandler Me.Activated, AddressOf frmSync_Activated
         WindowState = FormWindowState.Minimized
         frmSync_Resize(sender, e)
     End Sub
@@ -92,7 +93,7 @@ Public Class frmSync
         Try
             Dim lProcess() As Process = Process.GetProcessesByName("EsCustOLCImport")
             If lProcess.Length > 0 Then
-                lProcess(0).Kill()
+                Array.Find(lProcess, Function(p) p.Id = Process.GetCurrentProcess().Id)?.Kill()
             End If
         Catch ex As Exception
         End Try
