@@ -221,7 +221,7 @@ Public Class OlcImportTests
     End Sub
 
     <Fact>
-    Public Sub AServiceErrorIsWrittenToItsErrlogAndNothingIsMarked()
+    Public Sub AServiceErrorOrNoAnswerIsWrittenToItsErrlogAndNothingIsMarked()
         AddCustomer(1, "Alpha Stores")
         StartProgram(ServiceAddress & "/EsComplaintService.svc/retired")
         Import()
@@ -229,6 +229,15 @@ Public Class OlcImportTests
         Assert.Contains("Endpoint not found", File.ReadAllText(lErrlog))
         File.Delete(lErrlog)
         Assert.Empty(Service.Customers)
+        Assert.Equal("", Rows(mOffice, "select ifnull(ChqClearType, '') from acm").Single()(0))
+        ' nothing answers at all: the request's failure is logged, not a null reference
+        lErrlog = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Errlog2.txt")
+        File.Delete(lErrlog)
+        mForm.Dispose()
+        StartProgram("http://127.0.0.1:9")
+        Import()
+        Assert.EndsWith(" 503", File.ReadAllText(lErrlog))
+        File.Delete(lErrlog)
         Assert.Equal("", Rows(mOffice, "select ifnull(ChqClearType, '') from acm").Single()(0))
     End Sub
 

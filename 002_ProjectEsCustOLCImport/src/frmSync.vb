@@ -254,6 +254,9 @@ Public Class frmSync
                     reader.Close()
                 End Try
             End Using
+        Catch e As WebException When e.Response Is Nothing
+            mStatusCode = HttpStatusCode.ServiceUnavailable
+            mStrResponse = e.Message
         Catch e As WebException
             mStatusCode = CInt(DirectCast(e.Response, HttpWebResponse).StatusCode)
             Dim readerError As New StreamReader(e.Response.GetResponseStream())
