@@ -140,7 +140,7 @@ Public Class OlcImportTests
     <Fact>
     Public Sub ImportCloseComplaintsAddsTheClosedCall()
         AddCustomer(8, "Epsilon Foods")
-        Execute(mOffice, "update acm set ChqClearType = '#'")
+        Execute(mOffice, "update acm set ChqClearType = '#', InvName = null, Gstno = null, CustMaxUser = null")
         Dim lComplaint = Complaint(42, 8, "Epsilon Foods")
         lComplaint("status") = "X"
         lComplaint("closed_by") = "Ravi Kumar"
@@ -207,9 +207,9 @@ Public Class OlcImportTests
     End Sub
 
     <Fact>
-    Public Sub ImportComplaintMarksAnUnknownCustomerNAAndLeavesAnInvalidEmailOut()
+    Public Sub ImportComplaintTakesNullCustomerFieldsMarksAnUnknownCustomerNAAndLeavesAnInvalidEmailOut()
         AddCustomer(7, "Delta Traders")
-        Execute(mOffice, "update acm set ChqClearType = '#', EMail = 'old@demo.in'")
+        Execute(mOffice, "update acm set ChqClearType = '#', EMail = 'old@demo.in', InvName = null, Gstno = null, CustMaxUser = null")
         Dim lKnown = Complaint(43, 7, "Delta Traders", "not an email")
         Dim lUnknown = Complaint(44, 7, "Someone Else")
         StartProgram()

@@ -405,11 +405,11 @@ Public Class frmSync
                         lDa = gda.GetRecords("select Gstno,code,Addons,InvName,CustMaxUser,DataSepTill from acm where slcd='CL' and code=" & lComplaint.Acno & " and name='" & SqlText(lComplaint.Name) & "'")
                         If lDa.HasRows Then
                             lDa.Read()
-                            lRepInvName = CStr(lDa("InvName"))
-                            lRepGsNo = CStr(lDa("Gstno"))
+                            lRepInvName = lDa("InvName").ToString
+                            lRepGsNo = lDa("Gstno").ToString
                             lCuCode = CLng(lDa("code"))
                             lGsOn = CInt(lDa("Addons"))
-                            lRepFiles = CStr(lDa("CustMaxUser"))
+                            lRepFiles = lDa("CustMaxUser").ToString
                             lRep15 = CInt(lDa("DataSepTill"))
                             lNewCustCreated = True
                             lCallStatus = "P"
@@ -559,11 +559,11 @@ Public Class frmSync
                             lDa = gda.GetRecords("select Gstno,code,Addons,InvName,CustMaxUser,DataSepTill from acm where slcd='CL' and code=" & lComplaint.Acno)
                             If lDa.HasRows Then
                                 lDa.Read()
-                                lRepInvName = CStr(lDa("InvName"))
-                                lRepGsNo = CStr(lDa("Gstno"))
+                                lRepInvName = lDa("InvName").ToString
+                                lRepGsNo = lDa("Gstno").ToString
                                 lCuCode = CLng(lDa("code"))
                                 lGsOn = CInt(lDa("Addons"))
-                                lRepFiles = CStr(lDa("CustMaxUser"))
+                                lRepFiles = lDa("CustMaxUser").ToString
                                 lRep15 = CInt(lDa("DataSepTill"))
                                 lNewCustCreated = True
                             End If
