@@ -694,13 +694,14 @@ Public Class frmSync
                     End If
                     lCustCodes = Strings.Left(lCustCodes, Len(lCustCodes) - 1)
 
-                    Dim lTrans As SqlClient.SqlTransaction
+                    Dim lTrans As SqlClient.SqlTransaction = Nothing
                     Try
                         lTrans = db.BeginTransaction
                         gda.InsertUpdateDeleteRecord("update AcmDeleted set SyncMark = '#' where code in (" & lCustCodes & ")", lTrans)
                         lTrans.Commit()
                     Catch ex As Exception
-                        If Not IsDBNull(lTrans) Then lTrans.Rollback()
+                        If lTrans IsNot Nothing Then lTrans.Rollback()
+                        Throw
                     End Try
                 End If
                 lDa.Close()
@@ -787,13 +788,14 @@ Public Class frmSync
                     End If
                     lCustCodes = Strings.Left(lCustCodes, Len(lCustCodes) - 1)
 
-                    Dim lTrans As SqlClient.SqlTransaction
+                    Dim lTrans As SqlClient.SqlTransaction = Nothing
                     Try
                         lTrans = db.BeginTransaction
                         gda.InsertUpdateDeleteRecord("update acm set ChqClearType = '#' where slcd = 'CL' and code in (" & lCustCodes & ")", lTrans)
                         lTrans.Commit()
                     Catch ex As Exception
-                        If Not IsDBNull(lTrans) Then lTrans.Rollback()
+                        If lTrans IsNot Nothing Then lTrans.Rollback()
+                        Throw
                     End Try
                 End If
                 lDa.Close()
@@ -902,13 +904,14 @@ Public Class frmSync
                     End If
                     lCustCodes = Strings.Left(lCustCodes, Len(lCustCodes) - 1)
 
-                    Dim lTrans As SqlClient.SqlTransaction
+                    Dim lTrans As SqlClient.SqlTransaction = Nothing
                     Try
                         lTrans = db.BeginTransaction
                         gda.InsertUpdateDeleteRecord("update CallReport set SyncTag = '#' where Srlno in (" & lCustCodes & ")", lTrans)
                         lTrans.Commit()
                     Catch ex As Exception
-                        If Not IsDBNull(lTrans) Then lTrans.Rollback()
+                        If lTrans IsNot Nothing Then lTrans.Rollback()
+                        Throw
                     End Try
                 End If
                 lDa.Close()
