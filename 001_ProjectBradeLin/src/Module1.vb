@@ -57,6 +57,7 @@ err_:
         FSDO.Close()
         Exit Sub
 ErrorHandler:
+        If FSDO IsNot Nothing Then FSDO.Close()
         If Err.Number = 53 Then
             Exit Sub
         Else
