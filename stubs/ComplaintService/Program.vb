@@ -69,7 +69,7 @@ Public Module Program
             Reply(lContext, 200, New JObject)
             Return
         End If
-        Dim lArgs = lSegments.Skip(lAt + 2).ToList()
+        Dim lArgs = lSegments.Skip(lAt + 2).Select(AddressOf Uri.UnescapeDataString).ToList()
         Dim lRegCode = Val(lContext.Request.QueryString("regcode"))
         Dim lBody As JToken = Nothing
         If lContext.Request.HttpMethod = "POST" Then
