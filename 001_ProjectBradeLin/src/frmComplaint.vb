@@ -374,25 +374,26 @@ Public Class frmComplaint
                     Try
                         mStrResponse = responseStream.ReadToEnd()
                     Catch ex As Exception
-
+                        Throw
                     Finally
                         responseStream.Close()
                     End Try
                 End Using
             End Using
         Catch W As WebException
+            If W.Response Is Nothing Then Throw
             mStatusCode = CType(W.Response, HttpWebResponse).StatusCode
             Using responseStream = New StreamReader(W.Response.GetResponseStream())
                 Try
                     mStrResponse = responseStream.ReadToEnd()
                 Catch ex As Exception
-
+                    Throw
                 Finally
                     responseStream.Close()
                 End Try
             End Using
         Catch ex As Exception
-
+            Throw
         End Try
         Return mStrResponse
     End Function
@@ -414,6 +415,11 @@ Public Class frmComplaint
                 End Using
             End Using
         Catch W As WebException
+            If W.Response Is Nothing Then Throw
+            mStatusCode = CType(W.Response, HttpWebResponse).StatusCode
+            Using responseStream = New StreamReader(W.Response.GetResponseStream())
+                mStrResponse = responseStream.ReadToEnd()
+            End Using
         End Try
         Return mStrResponse
     End Function
