@@ -761,7 +761,7 @@ Public Class frmComplaint
         End Try
 
         Try
-            mJsonStr = "{""lStaffCode"": """ & Trim(txtPwd.Text) & """,""lAcno"": """ & mRegCode.ToString & """,""lStatus"": """"}"
+            mJsonStr = "{""lStaffCode"": " & Newtonsoft.Json.JsonConvert.ToString(Trim(txtPwd.Text)) & ",""lAcno"": """ & mRegCode.ToString & """,""lStatus"": """"}"
 
             mStrResponse = methodRequest(mUrlMarkCheckIn, mJsonStr)
 

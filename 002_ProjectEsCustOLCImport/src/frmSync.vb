@@ -970,7 +970,7 @@ Public Class frmSync
                             gda.InsertUpdateDeleteRecord(lSql)
 
                             lCheckInStatus = "X"
-                            lJson = "{" & """lStaffCode"": """ & lCheckIn.StaffCode.ToString & """," & """lStatus"": """ & lCheckInStatus & """" & "}"
+                            lJson = "{" & """lStaffCode"": " & JsonConvert.ToString(lCheckIn.StaffCode) & "," & """lStatus"": """ & lCheckInStatus & """" & "}"
                             mStrResponse = methodRequest(mUrlUpdateCheckIn, lJson, "POST")
                             If CheckStatusErr() Then
                                 Call CreateTextFile("Errlog3.txt", mStrResponse & " " & mStatusCode)
