@@ -929,6 +929,7 @@ Public Class frmComplaint
         Try
             If CheckForInternetConnection() = False Then
                 ClearLables()
+                btnViewHistory.Cursor = Cursors.Default
                 Exit Sub
             End If
         Catch ex As Exception
@@ -939,6 +940,7 @@ Public Class frmComplaint
 
             If mRegCode = 0 Then
                 MessageBox.Show("Incorrect Registration Code !!!", "DorreTra", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                btnViewHistory.Cursor = Cursors.Default
                 Exit Sub
             End If
 
@@ -950,6 +952,7 @@ Public Class frmComplaint
                 btnViewHistory.Visible = True
                 btnCloseCall.Visible = True
                 btnRegister.Visible = True
+                btnViewHistory.Cursor = Cursors.Default
                 Exit Sub
             End If
 
