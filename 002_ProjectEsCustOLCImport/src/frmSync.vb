@@ -250,6 +250,7 @@ Public Class frmSync
                 Try
                     mStrResponse = reader.ReadToEnd()
                 Catch ex As Exception
+                    Throw
                 Finally
                     reader.Close()
                 End Try
@@ -263,10 +264,12 @@ Public Class frmSync
             Try
                 mStrResponse = readerError.ReadToEnd()
             Catch ex As Exception
+                Throw
             Finally
                 readerError.Close()
             End Try
         Catch ex As Exception
+            Throw
         End Try
         Return mStrResponse
     End Function
