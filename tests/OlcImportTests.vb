@@ -10,7 +10,7 @@ Public Class OlcImportTests
 
     Public Sub New()
         StandIns.Start()
-        mOffice = NewCatalog("002_ProjectEsCustOLCImport")
+        mOffice = NewCatalog("ProjectEsCustOLCImport")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

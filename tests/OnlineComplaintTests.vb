@@ -10,7 +10,7 @@ Public Class OnlineComplaintTests
 
     Public Sub New()
         StandIns.Start()
-        mCustomer = NewCatalog("001_ProjectBradeLin")
+        mCustomer = NewCatalog("ProjectBradeLin")
         Execute(mCustomer, "insert into control (Compname1, Branch, Email, Tel, GSTNo, Mobile1, Mobile2, RegCode, Version, MaxUser, FinYear) " &
                 "values (@p0, '', @p1, @p2, @p3, @p4, '', 101, '1.5', '5', 2026)", "Demo Traders", "desk@demo.in", "022-555", "27AAAPL1234C1Z5", "9800000001")
         Service.Customers(101) = "Demo Traders"
@@ -230,7 +230,7 @@ Public Class OnlineComplaintTests
 
     <Fact>
     Public Sub WhatPart1DoesReachesPart2OnItsNextImport()
-        Dim lOffice = NewCatalog("002_ProjectEsCustOLCImport")
+        Dim lOffice = NewCatalog("ProjectEsCustOLCImport")
         Execute(lOffice, "insert into acm (Code, Name, Slcd) values (101, @p0, 'CL')", "Demo Traders")
         Execute(lOffice, "insert into acm (Code, Name, Slcd, GlType, Gstno, ChqClearType) values (50, 'Ravi Kumar', 'SF', 'S', 'STAFF1', '#')")
         Service.Customers.Clear()

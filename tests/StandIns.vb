@@ -30,7 +30,7 @@ Public Module StandIns
     Public Function NewCatalog(ByVal lProgram As String) As String
         mCatalogs += 1
         Dim lName = "Catalog" & mCatalogs
-        Execute(lName, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", lProgram, "src", "Tables.sql")))
+        Execute(lName, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", lProgram, "Tables.sql")))
         Return lName
     End Function
 
