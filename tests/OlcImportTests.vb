@@ -1,7 +1,7 @@
 Imports ProjectEsCustOLCImport
 Imports Service = ComplaintService.Program
 
-' Part 2 as the program joins it: frmSync, its Import button, its timer and its worker, against the stand-ins.
+' OLC Import as the program joins it: frmSync, its Import button, its timer and its worker, against the stand-ins.
 Public Class OlcImportTests
     Implements IDisposable
 
@@ -30,7 +30,7 @@ Public Class OlcImportTests
         Execute(mOffice, "insert into acm (Code, Name, Slcd) values (@p0, @p1, @p2)", lCode, lName, lSlcd)
     End Sub
 
-    ' a complaint as part 1 registers it, with the number the service gave it
+    ' a complaint as Online Complaint registers it, with the number the service gave it
     Private Function Complaint(ByVal lNo As Integer, ByVal lAcno As Integer, ByVal lName As String, Optional ByVal lEmail As String = "desk@demo.in") As JObject
         Dim lComplaint As New JObject From {
             {"complaint_no", lNo}, {"complaint_code", "2"}, {"acno", lAcno.ToString}, {"gstin", "27AAAPL1234C1Z5"}, {"name", lName},

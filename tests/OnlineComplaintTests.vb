@@ -1,7 +1,7 @@
 Imports ProjectBradeLin
 Imports Service = ComplaintService.Program
 
-' Part 1 as the program joins it: frmComplaint, its buttons and keys, against the stand-ins.
+' Online Complaint as the program joins it: frmComplaint, its buttons and keys, against the stand-ins.
 Public Class OnlineComplaintTests
     Implements IDisposable
 
@@ -21,7 +21,7 @@ Public Class OnlineComplaintTests
         RemoveSettings()
     End Sub
 
-    ' part 1 in a mode, with its settings files, as stubs/start writes them
+    ' Online Complaint in a mode, with its settings files, as stubs/start writes them
     Private Sub StartProgram(ByVal lMode As String, ByVal lUser As String, ParamArray lAnswers() As String)
         WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", SqlServerName, mCustomer)
         WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", Module1.EncryptPassword(lUser, "E"), Module1.EncryptPassword("sa", "E"), "", ServiceAddress)
@@ -29,7 +29,7 @@ Public Class OnlineComplaintTests
         ShowForm(lAnswers)
     End Sub
 
-    ' part 1 with the kind A: ServerName.txt names the Access database file
+    ' Online Complaint with the kind A: ServerName.txt names the Access database file
     Private Sub StartAccess(ByVal lFile As String, ParamArray lAnswers() As String)
         WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", lFile)
         WriteSetting(Windows.Forms.Application.StartupPath, "ServerDetail.txt", Module1.EncryptPassword("sa", "E"), Module1.EncryptPassword("sa", "E"), "A", ServiceAddress)
@@ -229,7 +229,7 @@ Public Class OnlineComplaintTests
     End Sub
 
     <Fact>
-    Public Sub WhatPart1DoesReachesPart2OnItsNextImport()
+    Public Sub WhatOnlineComplaintDoesReachesOlcImportOnItsNextImport()
         Dim lOffice = NewCatalog("ProjectEsCustOLCImport")
         Execute(lOffice, "insert into acm (Code, Name, Slcd) values (101, @p0, 'CL')", "Demo Traders")
         Execute(lOffice, "insert into acm (Code, Name, Slcd, GlType, Gstno, ChqClearType) values (50, 'Ravi Kumar', 'SF', 'S', 'STAFF1', '#')")

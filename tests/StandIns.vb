@@ -76,7 +76,7 @@ Public Module StandIns
         mSettings.Clear()
     End Sub
 
-    ' part 2 with its settings files, as stubs/start writes them
+    ' OLC Import with its settings files, as stubs/start writes them
     Public Function StartOlcImport(ByVal lOffice As String, Optional ByVal lService As String = ServiceAddress) As ProjectEsCustOLCImport.frmSync
         Dim lLogin = ProjectEsCustOLCImport.Module1.EncryptPassword("sa", "E")
         WriteSetting(AppDomain.CurrentDomain.BaseDirectory, "ServerName.txt", SqlServerName, lOffice)
@@ -87,7 +87,7 @@ Public Module StandIns
         Return lForm
     End Function
 
-    ' part 2's Import button, until its worker is done; clicked even while the form sits in the tray
+    ' OLC Import's Import button, until its worker is done; clicked even while the form sits in the tray
     Public Sub Import(ByVal lForm As ProjectEsCustOLCImport.frmSync)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lForm.btnSync, {EventArgs.Empty})
         WaitFor(Function() Not lForm.BackgroundWorker1.IsBusy)

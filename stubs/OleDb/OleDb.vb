@@ -1,5 +1,5 @@
-' Stand-in for System.Data.OleDb, compiled into part 1 when it is not built on Windows (Mono's
-' OleDbConnection.Open throws "OleDb is not implemented"). Only the members part 1 calls.
+' Stand-in for System.Data.OleDb, compiled into Online Complaint when it is not built on Windows (Mono's
+' OleDbConnection.Open throws "OleDb is not implemented"). Only the members Online Complaint calls.
 ' Provider=SQLOLEDB hands on to System.Data.SqlClient. Provider=Microsoft.Jet.OLEDB.4.0 stands in for the
 ' Access engine: it opens its Data Source file as a SQLite database through Mono.Data.Sqlite, accepts any
 ' database password, and fails on a missing file. No other provider can be had here.

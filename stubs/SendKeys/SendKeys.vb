@@ -1,5 +1,5 @@
-' Stand-in for SendKeys.Send alone, compiled into part 1 when it is not built on Windows: Mono's SendKeys
-' sends nothing (seen here). For the keys part 1 sends it does what they do in the active form:
+' Stand-in for SendKeys.Send alone, compiled into Online Complaint when it is not built on Windows: Mono's SendKeys
+' sends nothing (seen here). For the keys Online Complaint sends it does what they do in the active form:
 ' {tab} and +{tab} move the focus on and back, {Escape} presses the form's CancelButton.
 Namespace Global.System.Windows.Forms
 
