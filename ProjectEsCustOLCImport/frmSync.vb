@@ -326,24 +326,24 @@ Public Class frmSync
         Dim lDa As SqlClient.SqlDataReader
         Dim lArrayComplaints As JArray
         Dim lJObject As JObject
-        Dim lGsOn As Integer
-        Dim lRepFiles As String
+        Dim lAddons As Integer
+        Dim lCustMaxUser As String
         Dim lCuCode As Int64
-        Dim lRep15 As Integer
-        Dim lRepInvName As String
-        Dim lRepGsNo As String
-        Dim lNewCustCreated As Boolean
+        Dim lDataSepTill As Integer
+        Dim lInvName As String
+        Dim lGstNo As String
+        Dim lCustFound As Boolean
         Dim lsql As String
         Dim lCallStatus As String
         Dim lJson As String
-        lRepInvName = ""
-        lRepGsNo = ""
-        lRepFiles = ""
-        lRep15 = 0
+        lInvName = ""
+        lGstNo = ""
+        lCustMaxUser = ""
+        lDataSepTill = 0
         lCuCode = 0
         lCallStatus = ""
-        lNewCustCreated = False
-        lGsOn = 0
+        lCustFound = False
+        lAddons = 0
         Application.DoEvents()
         TimerAPI.Interval = mInterval
         Try
@@ -364,15 +364,15 @@ Public Class frmSync
             If Not lArrayComplaints Is Nothing Then
 
                 If mStrResponse IsNot Nothing And lArrayComplaints.Count > 0 And mStatusCode >= 200 And mStatusCode < 300 Then
-                    Dim mHeadLineCode As String
-                    Dim mDataLine As String
+                    Dim lCallTime As String
+                    Dim lCallAmPm As String
                     For i As Integer = 0 To lArrayComplaints.Count - 1
                         BackgroundWorker1.ReportProgress((100 / lArrayComplaints.Count) * i)
 
-                        lRepGsNo = ""
+                        lGstNo = ""
                         lCuCode = 0
-                        lGsOn = 0
-                        lNewCustCreated = False
+                        lAddons = 0
+                        lCustFound = False
 
                         lComplaint.ComplaintNo = lArrayComplaints(i).SelectToken("complaint_no")
                         lComplaint.ComplaintCode = lArrayComplaints(i).SelectToken("complaint_code")
@@ -396,35 +396,35 @@ Public Class frmSync
                         lDa = gda.GetRecords("select * from Callreport where Srlno=" & lComplaint.ComplaintNo)
                         If Not lDa.HasRows Then
                             If InStr(lComplaint.c_Time, ":") > 2 Then
-                                mHeadLineCode = Mid(lComplaint.c_Time, 1, 5)
+                                lCallTime = Mid(lComplaint.c_Time, 1, 5)
                             Else
-                                mHeadLineCode = Mid(lComplaint.c_Time, 1, 4)
+                                lCallTime = Mid(lComplaint.c_Time, 1, 4)
                             End If
-                            mDataLine = Strings.Right(lComplaint.c_Time, 2)
-                            lsql = "insert into Callreport(Srlno,ProblemType,ProblemDescription,Slcd,Acno,Remarks,CallDate,CallTime,CallAmPm,Mobile1,Mobile2,Branch,ProjectType,Name,Offline,CallType,UserName) values (" & lComplaint.ComplaintNo & "," & lComplaint.ComplaintCode & ",'" & GetComplaintName(lComplaint.ComplaintCode) & "','CL'," & lComplaint.Acno & ",'" & SqlText(lComplaint.Remarks) & "','" & lComplaint.c_Date & "','" & SqlText(mHeadLineCode) & "','" & SqlText(mDataLine) & "','" & SqlText(lComplaint.Mobile1) & "','" & SqlText(lComplaint.Mobile2) & "','" & SqlText(lComplaint.Branch) & "','" & SqlText(lComplaint.Project_type) & "','" & SqlText(lComplaint.Name) & "','" & SqlText(lComplaint.Offline) & "',0,'" & SqlText(lComplaint.Username) & "')"
+                            lCallAmPm = Strings.Right(lComplaint.c_Time, 2)
+                            lsql = "insert into Callreport(Srlno,ProblemType,ProblemDescription,Slcd,Acno,Remarks,CallDate,CallTime,CallAmPm,Mobile1,Mobile2,Branch,ProjectType,Name,Offline,CallType,UserName) values (" & lComplaint.ComplaintNo & "," & lComplaint.ComplaintCode & ",'" & GetComplaintName(lComplaint.ComplaintCode) & "','CL'," & lComplaint.Acno & ",'" & SqlText(lComplaint.Remarks) & "','" & lComplaint.c_Date & "','" & SqlText(lCallTime) & "','" & SqlText(lCallAmPm) & "','" & SqlText(lComplaint.Mobile1) & "','" & SqlText(lComplaint.Mobile2) & "','" & SqlText(lComplaint.Branch) & "','" & SqlText(lComplaint.Project_type) & "','" & SqlText(lComplaint.Name) & "','" & SqlText(lComplaint.Offline) & "',0,'" & SqlText(lComplaint.Username) & "')"
                             gda.InsertUpdateDeleteRecord(lsql)
                         End If
 
                         lDa = gda.GetRecords("select Gstno,code,Addons,InvName,CustMaxUser,DataSepTill from acm where slcd='CL' and code=" & lComplaint.Acno & " and name='" & SqlText(lComplaint.Name) & "'")
                         If lDa.HasRows Then
                             lDa.Read()
-                            lRepInvName = lDa("InvName").ToString
-                            lRepGsNo = lDa("Gstno").ToString
+                            lInvName = lDa("InvName").ToString
+                            lGstNo = lDa("Gstno").ToString
                             lCuCode = CLng(lDa("code"))
-                            lGsOn = CInt(lDa("Addons"))
-                            lRepFiles = lDa("CustMaxUser").ToString
-                            lRep15 = CInt(lDa("DataSepTill"))
-                            lNewCustCreated = True
+                            lAddons = CInt(lDa("Addons"))
+                            lCustMaxUser = lDa("CustMaxUser").ToString
+                            lDataSepTill = CInt(lDa("DataSepTill"))
+                            lCustFound = True
                             lCallStatus = "P"
                         Else
                             lCallStatus = "NA"
-                            lRepInvName = ""
-                            lRepFiles = ""
-                            lRep15 = 0
+                            lInvName = ""
+                            lCustMaxUser = ""
+                            lDataSepTill = 0
                         End If
                         lDa.Close()
-                        If lNewCustCreated = True And lGsOn = 0 Then
-                            If lRepGsNo <> lComplaint.GSTNo And lRepInvName = "" Then
+                        If lCustFound = True And lAddons = 0 Then
+                            If lGstNo <> lComplaint.GSTNo And lInvName = "" Then
                                 gda.InsertUpdateDeleteRecord("update acm set Fathername='" & SqlText(lComplaint.GSTNo) & "' where slcd = 'CL' and code=" & lComplaint.Acno)
                             End If
                             If lComplaint.Telephone <> "" Then
@@ -438,10 +438,10 @@ Public Class frmSync
                             If lComplaint.EsVersion <> 0 Then
                                 gda.InsertUpdateDeleteRecord("update acm set EsVersion=" & lComplaint.EsVersion & " where slcd = 'CL' and code=" & lComplaint.Acno)
                             End If
-                            If lComplaint.MaxUser <> "" And lComplaint.MaxUser <> lRepFiles Then
+                            If lComplaint.MaxUser <> "" And lComplaint.MaxUser <> lCustMaxUser Then
                                 gda.InsertUpdateDeleteRecord("update acm set CustMaxUser='" & SqlText(lComplaint.MaxUser) & "' where slcd = 'CL' and code=" & lComplaint.Acno)
                             End If
-                            If lComplaint.DataSep <> 0 And lComplaint.DataSep <> lRep15 Then
+                            If lComplaint.DataSep <> 0 And lComplaint.DataSep <> lDataSepTill Then
                                 gda.InsertUpdateDeleteRecord("update acm set DataSepTill=" & lComplaint.DataSep & " where slcd = 'CL' and code=" & lComplaint.Acno)
                             End If
 
@@ -484,23 +484,23 @@ Public Class frmSync
         Dim lDa As SqlClient.SqlDataReader
         Dim lArrayComplaints As JArray
         Dim lJObject As JObject
-        Dim lGsOn As Integer
-        Dim lRepFiles As String
+        Dim lAddons As Integer
+        Dim lCustMaxUser As String
         Dim lCuCode As Int64
-        Dim lRep15 As Integer
-        Dim lRepInvName As String
-        Dim lRepGsNo As String
-        Dim lNewCustCreated As Boolean
+        Dim lDataSepTill As Integer
+        Dim lInvName As String
+        Dim lGstNo As String
+        Dim lCustFound As Boolean
         Dim lsql As String
         Dim lCallStatus As String
         Dim lJson As String
-        lRepInvName = ""
-        lRepGsNo = ""
-        lRepFiles = ""
-        lRep15 = 0
+        lInvName = ""
+        lGstNo = ""
+        lCustMaxUser = ""
+        lDataSepTill = 0
         lCuCode = 0
-        lNewCustCreated = False
-        lGsOn = 0
+        lCustFound = False
+        lAddons = 0
         Application.DoEvents()
         TimerAPI.Interval = mInterval
         Try
@@ -521,12 +521,12 @@ Public Class frmSync
             If Not lArrayComplaints Is Nothing Then
 
                 If mStrResponse IsNot Nothing And lArrayComplaints.Count > 0 And mStatusCode >= 200 And mStatusCode < 300 Then
-                    Dim mHeadLineCode As String
-                    Dim mDataLine As String
+                    Dim lCallTime As String
+                    Dim lCallAmPm As String
                     For i As Integer = 0 To lArrayComplaints.Count - 1
                         BackgroundWorker1.ReportProgress((100 / lArrayComplaints.Count) * i)
 
-                        lNewCustCreated = False
+                        lCustFound = False
 
                         lComplaint.ComplaintNo = lArrayComplaints(i).SelectToken("complaint_no")
                         lComplaint.ComplaintCode = lArrayComplaints(i).SelectToken("complaint_code")
@@ -551,28 +551,28 @@ Public Class frmSync
                         lDa = gda.GetRecords("select * from Callreport where Srlno=" & lComplaint.ComplaintNo)
                         If Not lDa.HasRows Then
                             If InStr(lComplaint.c_Time, ":") > 2 Then
-                                mHeadLineCode = Mid(lComplaint.c_Time, 1, 5)
+                                lCallTime = Mid(lComplaint.c_Time, 1, 5)
                             Else
-                                mHeadLineCode = Mid(lComplaint.c_Time, 1, 4)
+                                lCallTime = Mid(lComplaint.c_Time, 1, 4)
                             End If
-                            mDataLine = Strings.Right(lComplaint.c_Time, 2)
+                            lCallAmPm = Strings.Right(lComplaint.c_Time, 2)
                             lsql = "insert into Callreport(Srlno,ProblemType,ProblemDescription,Slcd,Acno,ExecutiveRemark,CallDate,CallTime,CallAmPm,Mobile1,Mobile2,Branch,ProjectType,Name,Offline,CallType,UserName,ExecutiveName,CallStatus,CloseDate,CloseTime,CloseAmPm) " & _
-                                   "values (" & lComplaint.ComplaintNo & "," & lComplaint.ComplaintCode & ",'" & GetComplaintName(lComplaint.ComplaintCode) & "','CL'," & lComplaint.Acno & ",'" & SqlText(lComplaint.StaffRemarks) & "','" & lComplaint.c_Date & "','" & SqlText(mHeadLineCode) & "','" & SqlText(mDataLine) & "','" & SqlText(lComplaint.Mobile1) & "','" & SqlText(lComplaint.Mobile2) & "','" & SqlText(lComplaint.Branch) & "','" & SqlText(lComplaint.Project_type) & "','" & SqlText(lComplaint.Name) & "','" & SqlText(lComplaint.Offline) & "',2" & ",'" & SqlText(lComplaint.StaffName) & "','" & SqlText(lComplaint.StaffName) & "',1,'" & lComplaint.c_Date & "','" & SqlText(mHeadLineCode) & "','" & SqlText(mDataLine) & "')"
+                                   "values (" & lComplaint.ComplaintNo & "," & lComplaint.ComplaintCode & ",'" & GetComplaintName(lComplaint.ComplaintCode) & "','CL'," & lComplaint.Acno & ",'" & SqlText(lComplaint.StaffRemarks) & "','" & lComplaint.c_Date & "','" & SqlText(lCallTime) & "','" & SqlText(lCallAmPm) & "','" & SqlText(lComplaint.Mobile1) & "','" & SqlText(lComplaint.Mobile2) & "','" & SqlText(lComplaint.Branch) & "','" & SqlText(lComplaint.Project_type) & "','" & SqlText(lComplaint.Name) & "','" & SqlText(lComplaint.Offline) & "',2" & ",'" & SqlText(lComplaint.StaffName) & "','" & SqlText(lComplaint.StaffName) & "',1,'" & lComplaint.c_Date & "','" & SqlText(lCallTime) & "','" & SqlText(lCallAmPm) & "')"
                             gda.InsertUpdateDeleteRecord(lsql)
                             lDa = gda.GetRecords("select Gstno,code,Addons,InvName,CustMaxUser,DataSepTill from acm where slcd='CL' and code=" & lComplaint.Acno)
                             If lDa.HasRows Then
                                 lDa.Read()
-                                lRepInvName = lDa("InvName").ToString
-                                lRepGsNo = lDa("Gstno").ToString
+                                lInvName = lDa("InvName").ToString
+                                lGstNo = lDa("Gstno").ToString
                                 lCuCode = CLng(lDa("code"))
-                                lGsOn = CInt(lDa("Addons"))
-                                lRepFiles = lDa("CustMaxUser").ToString
-                                lRep15 = CInt(lDa("DataSepTill"))
-                                lNewCustCreated = True
+                                lAddons = CInt(lDa("Addons"))
+                                lCustMaxUser = lDa("CustMaxUser").ToString
+                                lDataSepTill = CInt(lDa("DataSepTill"))
+                                lCustFound = True
                             End If
                             lDa.Close()
-                            If lNewCustCreated = True And lGsOn = 0 Then
-                                If lRepGsNo <> lComplaint.GSTNo And lRepInvName = "" Then
+                            If lCustFound = True And lAddons = 0 Then
+                                If lGstNo <> lComplaint.GSTNo And lInvName = "" Then
                                     gda.InsertUpdateDeleteRecord("update acm set Fathername='" & SqlText(lComplaint.GSTNo) & "' where slcd = 'CL' and code=" & lComplaint.Acno)
                                 End If
                                 If lComplaint.Telephone <> "" Then
@@ -586,10 +586,10 @@ Public Class frmSync
                                 If lComplaint.EsVersion <> 0 Then
                                     gda.InsertUpdateDeleteRecord("update acm set EsVersion=" & lComplaint.EsVersion & " where slcd = 'CL' and code=" & lComplaint.Acno)
                                 End If
-                                If lComplaint.MaxUser <> "" And lComplaint.MaxUser <> lRepFiles Then
+                                If lComplaint.MaxUser <> "" And lComplaint.MaxUser <> lCustMaxUser Then
                                     gda.InsertUpdateDeleteRecord("update acm set CustMaxUser='" & SqlText(lComplaint.MaxUser) & "' where slcd = 'CL' and code=" & lComplaint.Acno)
                                 End If
-                                If lComplaint.DataSep <> 0 And lComplaint.DataSep <> lRep15 Then
+                                If lComplaint.DataSep <> 0 And lComplaint.DataSep <> lDataSepTill Then
                                     gda.InsertUpdateDeleteRecord("update acm set DataSepTill=" & lComplaint.DataSep & " where slcd = 'CL' and code=" & lComplaint.Acno)
                                 End If
 
