@@ -915,7 +915,6 @@ Public Class frmComplaint
         Dim lCount As Long
         Dim v_NewJsonText As JObject
         Dim v_jvArray As JArray
-        Dim v_UserCode As String = ""
 
         btnViewHistory.Cursor = Cursors.WaitCursor
         lblTotCount.Text = ""

@@ -9,7 +9,7 @@ Module Module1
     Public gda As New DataAccess
     Function Connect() As Boolean
         Dim FSDO As StreamReader
-        Dim chk, kPtr, ServerName As String
+        Dim ServerName As String
         On Error GoTo err_
 
         FSDO = My.Computer.FileSystem.OpenTextFileReader(My.Application.Info.DirectoryPath & "\ServerName.txt")
@@ -20,7 +20,6 @@ Module Module1
         End If
 
         gDBaseName = FSDO.ReadLine()
-        chk = gDBaseName
 
         CheckServerDetail()
         CheckAPI_Detail()
@@ -53,8 +52,6 @@ err_:
 
     Sub CheckAPI_Detail()
         Dim sPtr As StreamReader
-        Dim Location As String
-        Dim IsFtpON As String
         gIP = "https://203.0.113.10"
         Try
             sPtr = My.Computer.FileSystem.OpenTextFileReader(Application.StartupPath & "\SyncDetail.txt")

@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Net
 Imports System.Text
-Imports System.Text.RegularExpressions
 Imports System.Web
 Imports System.Web.Script.Serialization
 Imports Newtonsoft.Json
@@ -328,7 +327,6 @@ Public Class frmSync
         Dim lJObject As JObject
         Dim lAddons As Integer
         Dim lCustMaxUser As String
-        Dim lCuCode As Int64
         Dim lDataSepTill As Integer
         Dim lInvName As String
         Dim lGstNo As String
@@ -340,7 +338,6 @@ Public Class frmSync
         lGstNo = ""
         lCustMaxUser = ""
         lDataSepTill = 0
-        lCuCode = 0
         lCallStatus = ""
         lCustFound = False
         lAddons = 0
@@ -370,7 +367,6 @@ Public Class frmSync
                         BackgroundWorker1.ReportProgress((100 / lArrayComplaints.Count) * i)
 
                         lGstNo = ""
-                        lCuCode = 0
                         lAddons = 0
                         lCustFound = False
 
@@ -410,7 +406,6 @@ Public Class frmSync
                             lDa.Read()
                             lInvName = lDa("InvName").ToString
                             lGstNo = lDa("Gstno").ToString
-                            lCuCode = CLng(lDa("code"))
                             lAddons = CInt(lDa("Addons"))
                             lCustMaxUser = lDa("CustMaxUser").ToString
                             lDataSepTill = CInt(lDa("DataSepTill"))
@@ -486,7 +481,6 @@ Public Class frmSync
         Dim lJObject As JObject
         Dim lAddons As Integer
         Dim lCustMaxUser As String
-        Dim lCuCode As Int64
         Dim lDataSepTill As Integer
         Dim lInvName As String
         Dim lGstNo As String
@@ -498,7 +492,6 @@ Public Class frmSync
         lGstNo = ""
         lCustMaxUser = ""
         lDataSepTill = 0
-        lCuCode = 0
         lCustFound = False
         lAddons = 0
         Application.DoEvents()
@@ -564,7 +557,6 @@ Public Class frmSync
                                 lDa.Read()
                                 lInvName = lDa("InvName").ToString
                                 lGstNo = lDa("Gstno").ToString
-                                lCuCode = CLng(lDa("code"))
                                 lAddons = CInt(lDa("Addons"))
                                 lCustMaxUser = lDa("CustMaxUser").ToString
                                 lDataSepTill = CInt(lDa("DataSepTill"))
@@ -1031,8 +1023,6 @@ Public Class frmSync
     End Function
     Public Function ValidateEmailAddress(ByVal emailaddress As String) As Boolean
         Try
-            Dim str As String = emailaddress
-            Dim regEmail As New Regex("\w+@[a-zA-Z_]+?\.[a-zA-Z]{2,3}")
             Dim mailAddr As New System.Net.Mail.MailAddress(emailaddress)
             Return True
         Catch ex As Exception
