@@ -430,7 +430,7 @@ Public Class frmComplaint
 
         Dim ListDatarow As New List(Of Dictionary(Of [String], Object))
         Dim DatarowDic As Dictionary(Of [String], Object)
-        jsSerializer.MaxJsonLength = CType("2147483647", Int32)
+        jsSerializer.MaxJsonLength = Int32.MaxValue
 
         For Each datarow As DataRow In dt.Rows
             DatarowDic = New Dictionary(Of [String], Object)

@@ -985,7 +985,7 @@ Public Class frmSync
     Private Function CreateJson(ByVal dt As DataTable) As String
         Dim js As New JavaScriptSerializer
         Dim rows As New List(Of Dictionary(Of String, Object))
-        js.MaxJsonLength = "2147483647"
+        js.MaxJsonLength = Int32.MaxValue
         For Each dr As DataRow In dt.Rows
             Dim row As New Dictionary(Of String, Object)
             For Each col As DataColumn In dt.Columns
