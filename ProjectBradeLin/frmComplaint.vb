@@ -373,8 +373,6 @@ Public Class frmComplaint
                 Using responseStream = New StreamReader(response.GetResponseStream())
                     Try
                         mStrResponse = responseStream.ReadToEnd()
-                    Catch ex As Exception
-                        Throw
                     Finally
                         responseStream.Close()
                     End Try
@@ -386,14 +384,10 @@ Public Class frmComplaint
             Using responseStream = New StreamReader(W.Response.GetResponseStream())
                 Try
                     mStrResponse = responseStream.ReadToEnd()
-                Catch ex As Exception
-                    Throw
                 Finally
                     responseStream.Close()
                 End Try
             End Using
-        Catch ex As Exception
-            Throw
         End Try
         Return mStrResponse
     End Function

@@ -248,8 +248,6 @@ Public Class frmSync
                 Dim reader As New StreamReader(response.GetResponseStream())
                 Try
                     mStrResponse = reader.ReadToEnd()
-                Catch ex As Exception
-                    Throw
                 Finally
                     reader.Close()
                 End Try
@@ -262,13 +260,9 @@ Public Class frmSync
             Dim readerError As New StreamReader(e.Response.GetResponseStream())
             Try
                 mStrResponse = readerError.ReadToEnd()
-            Catch ex As Exception
-                Throw
             Finally
                 readerError.Close()
             End Try
-        Catch ex As Exception
-            Throw
         End Try
         Return mStrResponse
     End Function
