@@ -623,8 +623,8 @@ Public Class frmSync
         Application.DoEvents()
         TimerAPI.Interval = mInterval
         Dim lStartCode As Object
-        Dim lChkRsize As Integer = 100
-        Dim mTotalCount As Integer
+        Dim lChunkSize As Integer = 100
+        Dim lChunkCount As Integer
         Dim lsql As String
         Dim lCustCodes As String
         Dim lRecordCount As Integer
@@ -636,9 +636,9 @@ Public Class frmSync
         End Try
 
         lRecordCount = gda.GetRecordsCount("Select count(*) from AcmDeleted with (nolock) where (SyncMark <> '#' or SyncMark is null)")
-        mTotalCount = lRecordCount / lChkRsize
-        If mTotalCount < lRecordCount / lChkRsize Then
-            mTotalCount = mTotalCount + 1
+        lChunkCount = lRecordCount / lChunkSize
+        If lChunkCount < lRecordCount / lChunkSize Then
+            lChunkCount = lChunkCount + 1
         End If
         lStartCode = 0
 
@@ -658,13 +658,13 @@ Public Class frmSync
 
             gda.InsertUpdateDeleteRecord("select * into zzTempDelCust from AcmDeleted with (nolock) where (SyncMark <> '#' or SyncMark is null)")
             gda.InsertUpdateDeleteRecord("update zzTempDelCust set name = REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(Name,'""','`'),']','`'),'[','`'),'}','`'),'{','`'),';','`'),'%','`'),'\','`'),'''','`')")
-            BackgroundWorker1.ReportProgress(mTotalCount)
-            For ij As Integer = 1 To mTotalCount
-                BackgroundWorker1.ReportProgress((100 / mTotalCount) * ij)
+            BackgroundWorker1.ReportProgress(lChunkCount)
+            For ij As Integer = 1 To lChunkCount
+                BackgroundWorker1.ReportProgress((100 / lChunkCount) * ij)
                 mJsonStr = ""
                 lCustCodes = ""
                 dt.Rows.Clear()
-                lsql = "select Top " & lChkRsize & " a.Code,a.Name" & " from zzTempDelCust a where (a.SyncMark <> '#' or a.SyncMark is null) and a.code > " & lStartCode & " order by a.code"
+                lsql = "select Top " & lChunkSize & " a.Code,a.Name" & " from zzTempDelCust a where (a.SyncMark <> '#' or a.SyncMark is null) and a.code > " & lStartCode & " order by a.code"
                 lDa = gda.GetRecords(lsql)
                 If lDa.HasRows Then
                     Do While lDa.Read
@@ -717,8 +717,8 @@ Public Class frmSync
         Application.DoEvents()
         TimerAPI.Interval = mInterval
         Dim lStartCode As Object
-        Dim lChkRsize As Integer = 100
-        Dim mTotalCount As Integer
+        Dim lChunkSize As Integer = 100
+        Dim lChunkCount As Integer
         Dim lsql As String
         Dim lCustCodes As String
         Dim lRecordCount As Integer
@@ -730,9 +730,9 @@ Public Class frmSync
         End Try
 
         lRecordCount = gda.GetRecordsCount("Select count(*) from acm with (nolock) where slcd = 'CL' and (ChqClearType <> '#' or ChqClearType is null) and code > 0 ")
-        mTotalCount = lRecordCount / lChkRsize
-        If mTotalCount < lRecordCount / lChkRsize Then
-            mTotalCount = mTotalCount + 1
+        lChunkCount = lRecordCount / lChunkSize
+        If lChunkCount < lRecordCount / lChunkSize Then
+            lChunkCount = lChunkCount + 1
         End If
         lStartCode = 0
 
@@ -752,13 +752,13 @@ Public Class frmSync
 
             gda.InsertUpdateDeleteRecord("select * into zzTempCustomer from acm with (nolock) where slcd = 'CL' and (ChqClearType <> '#' or ChqClearType is null) and code > 0")
             gda.InsertUpdateDeleteRecord("update zzTempCustomer set name = REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(Name,'""','`'),']','`'),'[','`'),'}','`'),'{','`'),';','`'),'%','`'),'\','`'),'''','`')")
-            BackgroundWorker1.ReportProgress(mTotalCount)
-            For ij As Integer = 1 To mTotalCount
-                BackgroundWorker1.ReportProgress((100 / mTotalCount) * ij)
+            BackgroundWorker1.ReportProgress(lChunkCount)
+            For ij As Integer = 1 To lChunkCount
+                BackgroundWorker1.ReportProgress((100 / lChunkCount) * ij)
                 mJsonStr = ""
                 lCustCodes = ""
                 dt.Rows.Clear()
-                lsql = "select Top " & lChkRsize & " a.Code,a.Name" & " from zzTempCustomer a where (a.ChqClearType <> '#' or a.ChqClearType is null) and a.code > " & lStartCode & " order by a.code"
+                lsql = "select Top " & lChunkSize & " a.Code,a.Name" & " from zzTempCustomer a where (a.ChqClearType <> '#' or a.ChqClearType is null) and a.code > " & lStartCode & " order by a.code"
                 lDa = gda.GetRecords(lsql)
                 If lDa.HasRows Then
                     Do While lDa.Read
@@ -808,8 +808,8 @@ Public Class frmSync
         Dim lStartCode As Integer = 0
         Dim lStartRecId As Object = 0
 
-        Dim lChkRsize As Integer = 100
-        Dim mTotalCount As Integer
+        Dim lChunkSize As Integer = 100
+        Dim lChunkCount As Integer
         Dim lSql As String
         Dim lCustCodes As String
         Dim lRecordCount As Integer
@@ -823,9 +823,9 @@ Public Class frmSync
         End Try
 
         lRecordCount = gda.GetRecordsCount("Select count(*) from CallReport with (nolock) where Srlno < 0 and CallStatus = 1 and (SyncTag <> '#' or SyncTag is null)")
-        mTotalCount = lRecordCount / lChkRsize
-        If mTotalCount < lRecordCount / lChkRsize Then
-            mTotalCount = mTotalCount + 1
+        lChunkCount = lRecordCount / lChunkSize
+        If lChunkCount < lRecordCount / lChunkSize Then
+            lChunkCount = lChunkCount + 1
         End If
         Try
             gda.InsertUpdateDeleteRecord("drop table zzTempCallRep")
@@ -851,15 +851,15 @@ Public Class frmSync
             gda.InsertUpdateDeleteRecord("update zzTempCallRep set ExecutiveRemark = REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(ExecutiveRemark,'""','`'),']','`'),'[','`'),'}','`'),'{','`'),';','`'),'%','`'),'\','`'),'''','`')")
             gda.InsertUpdateDeleteRecord("update zzTempCallRep set ProblemDescription = REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(ProblemDescription,'""','`'),']','`'),'[','`'),'}','`'),'{','`'),';','`'),'%','`'),'\','`'),'''','`')")
             gda.InsertUpdateDeleteRecord("update zzTempCallRep set ExecutiveName = REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(ExecutiveName,'""','`'),']','`'),'[','`'),'}','`'),'{','`'),';','`'),'%','`'),'\','`'),'''','`')")
-            BackgroundWorker1.ReportProgress(mTotalCount)
-            For ij As Integer = 1 To mTotalCount
-                BackgroundWorker1.ReportProgress((100 / mTotalCount) * ij)
+            BackgroundWorker1.ReportProgress(lChunkCount)
+            For ij As Integer = 1 To lChunkCount
+                BackgroundWorker1.ReportProgress((100 / lChunkCount) * ij)
                 mJsonStr = ""
                 lCustCodes = ""
                 lStartRecId = 0
                 dt.Rows.Clear()
 
-                lSql = "select Top " & lChkRsize & " c.*,a.name as custname " & " from zzTempCallRep c inner join acm a on (c.acno=a.code and a.slcd = 'CL') where (c.SyncTag <> '#' or c.SyncTag is null) and c.Recid > " & lStartCode & " order by c.Recid"
+                lSql = "select Top " & lChunkSize & " c.*,a.name as custname " & " from zzTempCallRep c inner join acm a on (c.acno=a.code and a.slcd = 'CL') where (c.SyncTag <> '#' or c.SyncTag is null) and c.Recid > " & lStartCode & " order by c.Recid"
                 lDa = gda.GetRecords(lSql)
                 If lDa.HasRows Then
                     Do While lDa.Read
