@@ -12,7 +12,7 @@ Imports System.Security.Cryptography.X509Certificates
 
 Public Class frmSync
     Delegate Sub ProgramStopDel(ByVal lMessage As String)
-    Private Delegate Sub SwitchDelegate(ByVal [bool] As Boolean, ByVal lMessage As String)
+    Private Delegate Sub SwitchDelegate(ByVal lConnected As Boolean, ByVal lMessage As String)
     Dim mJsonStr As String
     Dim mStrResponse As String
     Dim mStatusCode As Integer
@@ -103,11 +103,11 @@ Public Class frmSync
         ServicePointManager.ServerCertificateValidationCallback = New System.Net.Security.RemoteCertificateValidationCallback(AddressOf ValidateRemoteCertificate)
 
         Dim mnu As MenuItem
-        Dim cent As New ContextMenu()
+        Dim ctxMenu As New ContextMenu()
         mnu = New MenuItem("Close")
         AddHandler mnu.Click, AddressOf btnClose_Click
-        cent.MenuItems.Add(mnu)
-        NotifyIconAPI.ContextMenu = cent
+        ctxMenu.MenuItems.Add(mnu)
+        NotifyIconAPI.ContextMenu = ctxMenu
 
         Try
             Dim lProcess() As Process = Process.GetProcessesByName("EsCustOLCImport")
@@ -188,20 +188,20 @@ Public Class frmSync
         Me.BringToFront()
     End Sub
 
-    Protected Sub Switch(ByVal [bool] As Boolean, Optional ByVal lMessage As String = "")
+    Protected Sub Switch(ByVal lConnected As Boolean, Optional ByVal lMessage As String = "")
         If lblGreen.InvokeRequired Then
             Dim d As New SwitchDelegate(AddressOf Switch)
-            lblGreen.Invoke(d, New Object() {[bool], lMessage})
+            lblGreen.Invoke(d, New Object() {lConnected, lMessage})
         End If
         If lblRed.InvokeRequired Then
             Dim d As New SwitchDelegate(AddressOf Switch)
-            lblRed.Invoke(d, New Object() {[bool], lMessage})
+            lblRed.Invoke(d, New Object() {lConnected, lMessage})
         End If
         If Label2.InvokeRequired Then
             Dim d As New SwitchDelegate(AddressOf Switch)
-            Label2.Invoke(d, New Object() {[bool], lMessage})
+            Label2.Invoke(d, New Object() {lConnected, lMessage})
         End If
-        If Not [bool] Then
+        If Not lConnected Then
             lblRed.Visible = True
             lblGreen.Visible = False
             Label2.Text = lMessage
@@ -806,12 +806,12 @@ Public Class frmSync
         Application.DoEvents()
         TimerAPI.Interval = mInterval
         Dim lStartCode As Integer = 0
-        Dim lStartRecId As Object = 0
+        Dim lSrlno As Object = 0
 
         Dim lChunkSize As Integer = 100
         Dim lChunkCount As Integer
         Dim lSql As String
-        Dim lCustCodes As String
+        Dim lSrlnos As String
         Dim lRecordCount As Integer
         Dim lFromTime As String, lToTime As String
 
@@ -855,8 +855,8 @@ Public Class frmSync
             For ij As Integer = 1 To lChunkCount
                 BackgroundWorker1.ReportProgress((100 / lChunkCount) * ij)
                 mJsonStr = ""
-                lCustCodes = ""
-                lStartRecId = 0
+                lSrlnos = ""
+                lSrlno = 0
                 dt.Rows.Clear()
 
                 lSql = "select Top " & lChunkSize & " c.*,a.name as custname " & " from zzTempCallRep c inner join acm a on (c.acno=a.code and a.slcd = 'CL') where (c.SyncTag <> '#' or c.SyncTag is null) and c.Recid > " & lStartCode & " order by c.Recid"
@@ -879,8 +879,8 @@ Public Class frmSync
 
                         dt.Rows.Add(lDa("acno").ToString, lDa("Srlno").ToString, lDa("ProblemDescription").ToString, lDa("CallDate").ToString, lFromTime, lDa("CloseDate").ToString, lToTime, lDa("custname").ToString, lDa("ExecutiveName").ToString, lDa("ExecutiveRemark").ToString)
                         lStartCode = lDa("Recid").ToString
-                        lStartRecId = lDa("Srlno").ToString
-                        lCustCodes = lStartRecId & "," & lCustCodes
+                        lSrlno = lDa("Srlno").ToString
+                        lSrlnos = lSrlno & "," & lSrlnos
                     Loop
                     mJsonStr = CreateJson(dt)
                 End If
@@ -891,12 +891,12 @@ Public Class frmSync
                         lDa.Close()
                         Exit Sub
                     End If
-                    lCustCodes = Strings.Left(lCustCodes, Len(lCustCodes) - 1)
+                    lSrlnos = Strings.Left(lSrlnos, Len(lSrlnos) - 1)
 
                     Dim lTrans As SqlClient.SqlTransaction = Nothing
                     Try
                         lTrans = db.BeginTransaction
-                        gda.InsertUpdateDeleteRecord("update CallReport set SyncTag = '#' where Srlno in (" & lCustCodes & ")", lTrans)
+                        gda.InsertUpdateDeleteRecord("update CallReport set SyncTag = '#' where Srlno in (" & lSrlnos & ")", lTrans)
                         lTrans.Commit()
                     Catch ex As Exception
                         If lTrans IsNot Nothing Then lTrans.Rollback()
@@ -916,7 +916,7 @@ Public Class frmSync
     Private Sub ImportCheckIn()
         Dim lCheckIn As New CheckIn
         Dim lDa As SqlClient.SqlDataReader
-        Dim lArrayComplaints As JArray
+        Dim lArrayCheckIns As JArray
         Dim lJObject As JObject
         Application.DoEvents()
         TimerAPI.Interval = mInterval
@@ -936,18 +936,18 @@ Public Class frmSync
             End If
 
             lJObject = JObject.Parse(mStrResponse)
-            lArrayComplaints = lJObject.GetValue("getcheckinResult")
-            If Not lArrayComplaints Is Nothing Then
+            lArrayCheckIns = lJObject.GetValue("getcheckinResult")
+            If Not lArrayCheckIns Is Nothing Then
 
-                If mStrResponse IsNot Nothing And lArrayComplaints.Count > 0 And mStatusCode >= 200 And mStatusCode < 300 Then
+                If mStrResponse IsNot Nothing And lArrayCheckIns.Count > 0 And mStatusCode >= 200 And mStatusCode < 300 Then
 
                     'Import Checkin
-                    For i As Integer = 0 To lArrayComplaints.Count - 1
-                        BackgroundWorker1.ReportProgress((100 / lArrayComplaints.Count) * i)
-                        lCheckIn.StaffCode = CStr(lArrayComplaints(i).SelectToken("StaffCode"))
-                        lCheckIn.Acno = lArrayComplaints(i).SelectToken("Acno")
-                        lCheckIn.s_Date = CDate(lArrayComplaints(i).SelectToken("s_date"))
-                        lCheckIn.s_Time = CStr(lArrayComplaints(i).SelectToken("s_time"))
+                    For i As Integer = 0 To lArrayCheckIns.Count - 1
+                        BackgroundWorker1.ReportProgress((100 / lArrayCheckIns.Count) * i)
+                        lCheckIn.StaffCode = CStr(lArrayCheckIns(i).SelectToken("StaffCode"))
+                        lCheckIn.Acno = lArrayCheckIns(i).SelectToken("Acno")
+                        lCheckIn.s_Date = CDate(lArrayCheckIns(i).SelectToken("s_date"))
+                        lCheckIn.s_Time = CStr(lArrayCheckIns(i).SelectToken("s_time"))
 
                         lDa = gda.GetRecords("select StaffCode from StaffCheckIn where StaffCode='" & SqlText(lCheckIn.StaffCode) & "' and sDate='" & lCheckIn.s_Date & "' union " & _
                                              "select a.Gstno from StaffAttendence s inner join acm a on (s.Acno=a.Code) where a.gstno ='" & SqlText(lCheckIn.StaffCode) & "' and s.Vdt = '" & lCheckIn.s_Date & "'")
