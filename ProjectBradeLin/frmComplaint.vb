@@ -83,7 +83,7 @@ Public Class frmComplaint
     Private Sub PickBillDetails()
 
         Dim rsTmp As OleDbDataReader
-        Dim mRegcode_ As String
+        Dim mRegName As String
 
         Try
             mStrSql = "Select * from control"
@@ -114,13 +114,13 @@ Public Class frmComplaint
                     If mPassword = "ADMIN" Then
                         mRegCode = Val(InputBox("Enter your Registration Code", "DorreTra"))
                         If mRegCode <> 0 Then
-                            mRegcode_ = CheckRegCode()
-                            If Trim(mRegcode_) = "" Then
+                            mRegName = CheckRegCode()
+                            If Trim(mRegName) = "" Then
                                 MessageBox.Show("Registration Code not Found !!!", "DorreTra", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                 Me.Close()
                                 Exit Sub
-                            ElseIf Strings.Left(Trim(mRegcode_), 25) <> Strings.Left(Trim(mCompName), 25) Then
-                                MessageBox.Show("Wrong Registration Name." & vbCrLf & vbCrLf & "[ " & mRegcode_ & " ]", "DorreTra", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            ElseIf Strings.Left(Trim(mRegName), 25) <> Strings.Left(Trim(mCompName), 25) Then
+                                MessageBox.Show("Wrong Registration Name." & vbCrLf & vbCrLf & "[ " & mRegName & " ]", "DorreTra", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                 Me.Close()
                                 Exit Sub
                             Else
@@ -167,7 +167,7 @@ Public Class frmComplaint
 
     Private Sub frmComplaint_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
-        Dim cnt As Boolean
+        Dim mConnected As Boolean
 
         ServicePointManager.ServerCertificateValidationCallback = AddressOf ValidateRemoteCertificate
         Call CheckServerDetail()
@@ -189,12 +189,12 @@ Public Class frmComplaint
         Else
             If db.State = ConnectionState.Closed Then
                 If gDbType = "A" Then
-                    cnt = ConnectAccess()
+                    mConnected = ConnectAccess()
                 Else
-                    cnt = Connect()
+                    mConnected = Connect()
                 End If
 
-                If cnt = True Then
+                If mConnected = True Then
                 Else
                     CreateTextFile("Errlog_Connection.txt", "No Database Connectivity !!! Try later !")
                 End If
@@ -280,7 +280,7 @@ Public Class frmComplaint
 
         Dim v_NewJsonText As JObject
         Dim v_jvArray As JArray
-        Dim v_UserCode As String = ""
+        Dim v_Branch As String = ""
 
         Try
             If CheckForInternetConnection() = False Then
@@ -293,9 +293,9 @@ Public Class frmComplaint
 
         Try
 
-            v_UserCode = IIf(Trim(lblBranch.Text) = "", "NA", Trim(lblBranch.Text))
+            v_Branch = IIf(Trim(lblBranch.Text) = "", "NA", Trim(lblBranch.Text))
 
-            mStrResponse = methodRequest(mUrlLastComplaint & mRegCode & "//" & v_UserCode, "", "GET")
+            mStrResponse = methodRequest(mUrlLastComplaint & mRegCode & "//" & v_Branch, "", "GET")
             v_NewJsonText = JObject.Parse(mStrResponse)
             v_jvArray = v_NewJsonText.GetValue("getlastcomplaintResult")
 
@@ -606,7 +606,7 @@ Public Class frmComplaint
 
     End Sub
 
-    Private Sub txtDesc_KeyDown(sender As Object, e As KeyEventArgs) Handles txtRemarks.KeyDown, txtMobile1.KeyDown, txtMobile2.KeyDown, txtEmail.KeyDown, txtTelephone.KeyDown, txtCPerson.KeyDown
+    Private Sub txtRemarks_KeyDown(sender As Object, e As KeyEventArgs) Handles txtRemarks.KeyDown, txtMobile1.KeyDown, txtMobile2.KeyDown, txtEmail.KeyDown, txtTelephone.KeyDown, txtCPerson.KeyDown
 
         If e.KeyCode = Keys.Enter Then
             If sender.name = "txtRemarks" Then
@@ -625,7 +625,7 @@ Public Class frmComplaint
         End If
     End Sub
 
-    Private Sub rdSoftwareQuery_KeyDown(sender As Object, e As KeyEventArgs) Handles rb_05.KeyDown, rb_03.KeyDown, rb_02.KeyDown, rb_08.KeyDown, rb_01.KeyDown, rb_09.KeyDown, rb_04.KeyDown, rb_07.KeyDown, rb_06.KeyDown
+    Private Sub rb_01_KeyDown(sender As Object, e As KeyEventArgs) Handles rb_05.KeyDown, rb_03.KeyDown, rb_02.KeyDown, rb_08.KeyDown, rb_01.KeyDown, rb_09.KeyDown, rb_04.KeyDown, rb_07.KeyDown, rb_06.KeyDown
         If e.KeyCode = Keys.Enter Then
             SendKeys.Send("{tab}")
         ElseIf e.KeyCode = Keys.Up Then

@@ -220,11 +220,11 @@ Public Class OnlineComplaintTests
         mForm.Activate()
         WaitFor(Function() Windows.Forms.Form.ActiveForm Is mForm, 5)
         mForm.txtMobile1.Focus()
-        PressKey("txtDesc_KeyDown", mForm.txtMobile1, Windows.Forms.Keys.Enter)
+        PressKey("txtRemarks_KeyDown", mForm.txtMobile1, Windows.Forms.Keys.Enter)
         WaitFor(Function() mForm.txtMobile2.Focused, 5)
-        PressKey("txtDesc_KeyDown", mForm.txtMobile2, Windows.Forms.Keys.Up)
+        PressKey("txtRemarks_KeyDown", mForm.txtMobile2, Windows.Forms.Keys.Up)
         WaitFor(Function() mForm.txtMobile1.Focused, 5)
-        PressKey("txtDesc_KeyDown", mForm.txtMobile1, Windows.Forms.Keys.Escape)
+        PressKey("txtRemarks_KeyDown", mForm.txtMobile1, Windows.Forms.Keys.Escape)
         WaitFor(Function() mForm.IsDisposed, 5)
     End Sub
 
