@@ -422,12 +422,12 @@ Public Class frmComplaint
 
         Dim jsSerializer = New JavaScriptSerializer
 
-        Dim ListDatarow As New List(Of Dictionary(Of [String], Object))
-        Dim DatarowDic As Dictionary(Of [String], Object)
+        Dim ListDatarow As New List(Of Dictionary(Of String, Object))
+        Dim DatarowDic As Dictionary(Of String, Object)
         jsSerializer.MaxJsonLength = Int32.MaxValue
 
         For Each datarow As DataRow In dt.Rows
-            DatarowDic = New Dictionary(Of [String], Object)
+            DatarowDic = New Dictionary(Of String, Object)
             For Each col As DataColumn In dt.Columns
                 DatarowDic.Add(col.ColumnName, datarow(col))
             Next

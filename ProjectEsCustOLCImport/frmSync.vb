@@ -226,7 +226,7 @@ Public Class frmSync
         End If
     End Function
 
-    Public Function methodRequest(ByVal url As String, ByVal reqString As String, Optional ByVal lReqMethod As String = "POST") As [String]
+    Public Function methodRequest(ByVal url As String, ByVal reqString As String, Optional ByVal lReqMethod As String = "POST") As String
         Dim request As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
         request.Method = lReqMethod
         request.ContentType = "application/json;charset=UTF-8"
